@@ -113,7 +113,7 @@ Friend Class frmUpdateDatabase
             Rename(strFileName, strTempFileName)
             ' Main.accdb has its own fixed password. Every other file uses the one read from
             ' Main.accdb at load.
-            If strFileName = My.Application.Info.DirectoryPath & "\Main.accdb" Then
+            If strFileName = Path.Combine(My.Application.Info.DirectoryPath, "Main.accdb") Then
                 oJRO.CompactDatabase("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strTempFileName & ";Jet OLEDB:Database Password=DATABASE_PASSWORD", "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strMustChangeFileName & ";Jet OLEDB:Engine Type=5;Jet OLEDB:Database Password=DATABASE_PASSWORD")
             Else
                 oJRO.CompactDatabase("Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strTempFileName & ";Jet OLEDB:Database Password=" & strPassWord, "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & strMustChangeFileName & ";Jet OLEDB:Engine Type=5;Jet OLEDB:Database Password=" & strPassWord)
@@ -172,7 +172,7 @@ Friend Class frmUpdateDatabase
                 Exit Sub
             End If
             tmpName = My.Application.Info.DirectoryPath & "\temp.mdb"
-            strLogFile = My.Application.Info.DirectoryPath & "\TheGoodLife_Net_Update_" & Format(Now, "dd_mm_yyyy") & ".txt"
+            strLogFile = My.Application.Info.DirectoryPath & "\TheGoodLife_Net_Update_" & Format(Now, "dd_MM_yyyy") & ".txt"
             ' Output mode replaces any log written earlier the same day, because the name carries
             ' only the date.
             FileOpen(1, strLogFile, OpenMode.Output)
