@@ -1,8 +1,6 @@
 ' Stand-in for ADO (ADODB) over the Access database engine, which can't be had here. A database is
 ' a file holding a DataSet's XML with its schema; its password is the DataSet's extended property
 ' "Password". Only the members that the program calls are here.
-Imports System.Data
-Imports System.Data.Common
 
 Namespace ADODB
 

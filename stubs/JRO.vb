@@ -1,6 +1,5 @@
 ' Stand-in for the JRO JetEngine that compacts Access databases, which can't be had here. It works
 ' on the files of the ADODB stand-in beside it.
-Imports System.Data
 
 Namespace JRO
 

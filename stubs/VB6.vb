@@ -1,5 +1,4 @@
 ' Stand-in for the VB6 compatibility library's Format, which is not on this machine.
-Imports System.Text.RegularExpressions
 
 Namespace Microsoft.VisualBasic.Compatibility.VB6
 
