@@ -4,11 +4,7 @@ Namespace Scripting
 
     Public Class FileSystemObject
         Public Function GetFile(ByVal FilePath As String) As File
-            Dim Info As New IO.FileInfo(FilePath)
-            If Not Info.Exists Then
-                Throw New IO.FileNotFoundException("File not found: " & FilePath, FilePath)
-            End If
-            Return New File(Info)
+            Return New File(New IO.FileInfo(FilePath))
         End Function
     End Class
 
@@ -16,6 +12,7 @@ Namespace Scripting
         Public ReadOnly Path As String
         Public ReadOnly Size As Long
 
+        ' A missing file raises an error when its Length is read.
         Friend Sub New(ByVal Info As IO.FileInfo)
             Path = Info.FullName
             Size = Info.Length
