@@ -108,8 +108,8 @@ Friend Class frmUpdateDatabase
         strSize = GetFileSize(strFileName)
         Try
             ' If a backup with today's date already exists, this throws and the file is logged as
-            ' an error without being changed. If compaction fails after this rename, the data is
-            ' left only under the dated name.
+            ' an error without being changed. If compaction fails after this rename, the backup is
+            ' renamed back.
             Rename(strFileName, strTempFileName)
             ' Main.accdb has its own fixed password. Every other file uses the one read from
             ' Main.accdb at load.
@@ -133,6 +133,7 @@ Friend Class frmUpdateDatabase
         Catch
             PrintLine(1, strFileName & " - " & Err.Description)
             PrintLine(1)
+            If Not IO.File.Exists(strFileName) Then Rename(strTempFileName, strFileName)
             Err.Clear()
         End Try
     End Function

@@ -43,12 +43,14 @@ Public Class ProgramTests
         File.WriteAllText(Path.Combine(Folder, "Old.mdb"), "")
         File.WriteAllText(Path.Combine(Folder, "Addresses.accdb.old"), "")
         Dim Kept As Byte() = File.ReadAllBytes(Path.Combine(Folder, "Kept.accdb"))
+        File.WriteAllText(Path.Combine(Folder, "Locked.accdb"), File.ReadAllText(Path.Combine(Folder, "Kept.accdb")).Replace("OpenSesame", "Another password"))
         Dim LogFile As String = Path.Combine(Folder, "TheGoodLife_Net_Update_" & Now.ToString("dd_MM_yyyy") & ".txt")
         Dim Log As String = ""
         Using Program As Process = Start(Folder)
-            ' The first tick comes 20 s after the start; the run ends with an entry for each database.
+            ' The first tick comes 20 s after the start; the run ends with an entry for each database
+            ' and Locked.accdb, which fails, back under its name.
             Dim Deadline As Date = Now.AddSeconds(90)
-            Do While Now < Deadline And Not (Regex.Matches(Log, "\.accdb +- ").Count = 3 And Regex.Matches(Log, "Compact OK").Count = Regex.Matches(Log, "Size After").Count)
+            Do While Now < Deadline And Not (Regex.Matches(Log, "\.accdb +- ").Count = 4 And File.Exists(Path.Combine(Folder, "Locked.accdb")) And Regex.Matches(Log, "Compact OK").Count = Regex.Matches(Log, "Size After").Count)
                 Threading.Thread.Sleep(1000)
                 If File.Exists(LogFile) Then Log = File.ReadAllText(LogFile)
             Loop
@@ -61,6 +63,9 @@ Public Class ProgramTests
         Next
         Assert.Matches(Regex.Escape(Path.Combine(Folder, "Kept.accdb")) & " - (?!Compact OK)\S", Log)
         Assert.Equal(Kept, File.ReadAllBytes(Path.Combine(Folder, "Kept.accdb")))
+        Assert.Matches(Regex.Escape(Path.Combine(Folder, "Locked.accdb")) & " - (?!Compact OK)\S", Log)
+        Assert.True(File.Exists(Path.Combine(Folder, "Locked.accdb")))
+        Assert.False(File.Exists(Path.Combine(Folder, "Locked_" & Stamp & ".bck")))
         Assert.DoesNotContain(".mdb", Log)
         Assert.DoesNotContain(".accdb.old", Log)
         Assert.Equal("OpenSesame", FirstValue(Path.Combine(Folder, "Main.accdb"), "DATABASE_PASSWORD", "MyRec", "PaswordDatabase"))
