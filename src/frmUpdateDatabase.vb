@@ -166,12 +166,6 @@ Friend Class frmUpdateDatabase
         Dim strDatabaseName As String
         Dim nProgress As Integer
         Try
-            If lstDatabaseStart.Items.Count = -1 Then
-                Beep()
-                PrintLine(1, "Could not find any database!")
-                PrintLine(1)
-                Exit Sub
-            End If
             tmpName = My.Application.Info.DirectoryPath & "\temp.mdb"
             strLogFile = My.Application.Info.DirectoryPath & "\TheGoodLife_Net_Update_" & Format(Now, "dd_MM_yyyy") & ".txt"
             ' Output mode replaces any log written earlier the same day, because the name carries
@@ -184,8 +178,14 @@ Friend Class frmUpdateDatabase
             ' The tick runs on the UI thread, and DoEvents in the loop would let it fire again, so
             ' the timer must be off before the loop starts.
             Timer1.Enabled = False
+            If lstDatabaseStart.Items.Count = 0 Then
+                Beep()
+                PrintLine(1, "Could not find any database!")
+                PrintLine(1)
+                Exit Sub
+            End If
             ProgressBar1.Value = nProgress
-            intStartSize = CShort(100 / lstDatabaseStart.Items.Count - 1)
+            intStartSize = CShort(100 / lstDatabaseStart.Items.Count)
             For i = 0 To lstDatabaseStart.Items.Count - 1
                 ' Selecting the item shows which file is being processed.
                 lstDatabaseStart.SelectedIndex = i
@@ -196,14 +196,15 @@ Friend Class frmUpdateDatabase
                     ProgressBar1.Value = nProgress
                 End If
             Next
-            FileClose(1)
-            oJRO = Nothing
             Label2.Visible = True
             btnShow.Visible = True
         Catch
             Beep()
             PrintLine(1, "Error: " & Err.Description)
             PrintLine(1)
+        Finally
+            FileClose(1)
+            oJRO = Nothing
         End Try
     End Sub
 	
