@@ -77,7 +77,7 @@ Public Class ProgramTests
         Dim Folder As String = NewFolder("Addresses")
         Using Program As Process = Start(Folder)
             ' The message box bears the program's title; answering it must end the program.
-            Using Answer As Process = Process.Start("timeout", "30 xdotool search --sync --name ^UpdateDatabase$ windowfocus --sync key Return")
+            Using Answer As Process = Process.Start("timeout", "30 xdotool search --sync --onlyvisible --name ^UpdateDatabase$ windowfocus --sync key Return")
                 Answer.WaitForExit()
                 Assert.Equal(0, Answer.ExitCode)
             End Using
