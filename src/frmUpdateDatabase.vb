@@ -142,7 +142,7 @@ Friend Class frmUpdateDatabase
 		Dim f As Scripting.File
         Dim lngSize As Integer
         
-        f = fs.GetFile(fs.GetFile(strFile).Path)
+        f = fs.GetFile(strFile)
         lngSize = f.Size
 		
         ' Uses the largest unit the size reaches, e.g. 1536000 bytes / 1048576 = 1.46 MB.

@@ -9,12 +9,10 @@ Namespace Scripting
     End Class
 
     Public Class File
-        Public ReadOnly Path As String
         Public ReadOnly Size As Long
 
         ' A missing file raises an error when its Length is read.
         Friend Sub New(ByVal Info As IO.FileInfo)
-            Path = Info.FullName
             Size = Info.Length
         End Sub
     End Class
