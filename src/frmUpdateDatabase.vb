@@ -23,13 +23,11 @@ Friend Class frmUpdateDatabase
     Private Sub LoadDatabase()
         Dim Counter As Integer
         Dim aFile() As String
-        Dim strFile As String
         Try
             aFile = Directory.GetFiles(My.Application.Info.DirectoryPath)
             For Counter = 0 To UBound(aFile)
-                strFile = aFile(Counter)
                 If GetFileExtension(aFile(Counter)) = "accdb" Then
-                    lstDatabaseStart.Items.Add(strFile)
+                    lstDatabaseStart.Items.Add(aFile(Counter))
                 End If
             Next Counter
         Catch ex As Exception
@@ -45,40 +43,33 @@ Friend Class frmUpdateDatabase
     Private Function GetFileExtension(ByVal Filename As String) As String
         Const DOT As String = "."
         Dim strTmpExt As String
-        Dim TmpFileExt As String
         Try
             strTmpExt = VB.Right(Filename, 2)
             If VB.Left(strTmpExt, 1) = DOT Then
-                TmpFileExt = VB.Right(Filename, 1)
-                GetFileExtension = TmpFileExt
+                GetFileExtension = VB.Right(Filename, 1)
                 Exit Function
             End If
             strTmpExt = VB.Right(Filename, 3)
             If VB.Left(strTmpExt, 1) = DOT Then
-                TmpFileExt = VB.Right(Filename, 2)
-                GetFileExtension = TmpFileExt
+                GetFileExtension = VB.Right(Filename, 2)
                 Exit Function
             End If
             strTmpExt = VB.Right(Filename, 4)
             If VB.Left(strTmpExt, 1) = DOT Then
-                TmpFileExt = VB.Right(Filename, 3)
-                GetFileExtension = TmpFileExt
+                GetFileExtension = VB.Right(Filename, 3)
                 Exit Function
             End If
             strTmpExt = VB.Right(Filename, 5)
             If VB.Left(strTmpExt, 1) = DOT Then
-                TmpFileExt = VB.Right(Filename, 4)
-                GetFileExtension = TmpFileExt
+                GetFileExtension = VB.Right(Filename, 4)
                 Exit Function
             End If
             strTmpExt = VB.Right(Filename, 6)
             If VB.Left(strTmpExt, 1) = DOT Then
-                TmpFileExt = VB.Right(Filename, 5)
-                GetFileExtension = TmpFileExt
+                GetFileExtension = VB.Right(Filename, 5)
                 Exit Function
             End If
-            TmpFileExt = "Unknown"
-            GetFileExtension = TmpFileExt
+            GetFileExtension = "Unknown"
             Exit Function
         Catch
             MsgBox(Err.Description)
